@@ -36,19 +36,19 @@ Module Server
                         ' /search/mall/<keyword>/-/f.1-p.<n>-s.5-...
                         Dim keyword = HttpUtility.UrlDecode(path(3))
                         Dim page = CInt(Regex.Match(path(5), "-p\.(\d+)-").Groups(1).Value)
-                        Dim found = products.Where(Function(p) p.Name.Contains(keyword)).ToList()
-                        For i = (page - 1) * PageSize To Math.Min(page * PageSize, found.Count) - 1
-                            body &= "<input type=""checkbox"" name=""itemCompare"" value=""1/" & found(i).Key & found(i).Status & """ id=""" & i & """>" & found(i).Name & vbLf
+                        For Each found In products.Where(Function(p) p.Name.Contains(keyword)).Skip((page - 1) * PageSize).Take(PageSize)
+                            body &= "<input type=""checkbox"" name=""itemCompare"" value=""1/" & found.Key & found.Status & """ id=""" & products.IndexOf(found) & """>" & found.Name & vbLf
                         Next
                     Case "review.rakuten.co.jp"
                         ' /item/1/<shop>_<item>/<n>.1/
                         charset = "euc-jp"
                         Dim key = path(3).Replace("_", "/")
                         Dim page = CInt(path(4).Split("."c)(0))
-                        If Not products.Any(Function(p) p.Key = key) Then
+                        Dim product = products.FirstOrDefault(Function(p) p.Key = key)
+                        If product.Key Is Nothing Then
                             status = "404 Not Found"
                         Else
-                            For Each review In products.First(Function(p) p.Key = key).Reviews.Skip((page - 1) * PageSize).Take(PageSize)
+                            For Each review In product.Reviews.Skip((page - 1) * PageSize).Take(PageSize)
                                 body &= "<dd class=""text"">" & review & "</dd>" & vbLf
                             Next
                         End If
