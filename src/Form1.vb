@@ -23,12 +23,12 @@ Public Class Form1
         Call approve()
         Call approves()
         If BackgroundWorker1.IsBusy <> True Then
-            BackgroundWorker1.RunWorkerAsync()
+            BackgroundWorker1.RunWorkerAsync(TextBox1.Text)
         End If
     End Sub
 
     Private Sub backgroundworker1_dowork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
-        Dim keyword As String = TextBox1.Text
+        Dim keyword As String = e.Argument
         If keyword = "" Then
             MsgBox("キーワードが指定されていません")
             Exit Sub
@@ -133,7 +133,7 @@ Public Class Form1
 
         Next
         MsgBox("レビューを出力しました")
-        ToolStripStatusLabel1.Text = "入力待ちです"
+        BackgroundWorker1.ReportProgress(2, "入力待ちです")
     End Sub
     Private Function review(ByVal num1 As String, ByVal num2 As String)
         Dim source2 As String = ""

@@ -23,14 +23,16 @@ Public Class Form1Tests
         Assert.False(File.Exists("C:\programfilesowl\1.txt"))
     End Sub
 
-    ' Begun behind the licence check, as Button1 does once it passes.
+    ' Begun behind the licence check, as Button1 does once it passes; the worker may touch no control.
     Private Function Collect(keyword As String, ParamArray expected() As String) As String
         Dim output = Path.Combine(CurDir(), keyword & ".txt")
         File.Delete(output)
         Using form As New Form1(), dialogs As New Dialogs()
             AddHandler form.BackgroundWorker1.ProgressChanged, Sub(sender, e) progress.Add(form.ToolStripStatusLabel1.Text)
+            Control.CheckForIllegalCrossThreadCalls = True
+            Dim handle = form.Handle
             form.TextBox1.Text = keyword
-            form.BackgroundWorker1.RunWorkerAsync()
+            form.BackgroundWorker1.RunWorkerAsync(form.TextBox1.Text)
             Do While form.BackgroundWorker1.IsBusy
                 Application.DoEvents()
                 Thread.Sleep(50)
@@ -47,7 +49,7 @@ Public Class Form1Tests
             "保温力が高く、朝入れたお茶が夕方まで温かいです。" & vbCrLf & "軽くて持ち運びやすいです。" & vbCrLf & "1000円安く買えました。" & vbCrLf &
             "子供が毎日学校に持って行っています。" & vbCrLf & "肩ひもが丈夫です。" & vbCrLf & "届くまで３日かかりました。" & vbCrLf,
             Collect("水筒", "レビューを出力しました"))
-        Assert.Equal({"楽天市場の商品を検索中", "1 商品目のレビューを収集中", "2 商品目のレビューを収集中"}, progress.Distinct())
+        Assert.Equal({"楽天市場の商品を検索中", "1 商品目のレビューを収集中", "2 商品目のレビューを収集中", "入力待ちです"}, progress.Distinct())
     End Sub
 
     <Theory>
