@@ -125,7 +125,7 @@ Public Class Form1
             End If
             BackgroundWorker1.ReportProgress(2, CStr(o) & " 商品目のレビューを収集中")
             o = o + 1
-            Dim iii As New StreamWriter(cpath & "\" & keyword & ".txt", True, System.Text.Encoding.Default)
+            Dim iii As New StreamWriter(cpath & "\" & String.Join("_", keyword.Split(Path.GetInvalidFileNameChars())) & ".txt", True, System.Text.Encoding.Default)
             iii.Write(writeText)
             iii.Close()
             writeText = ""
