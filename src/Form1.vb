@@ -47,13 +47,13 @@ Public Class Form1
 
         Try
             Dim r As System.Net.WebRequest = System.Net.WebRequest.Create(URL)
-            Dim res As System.Net.HttpWebResponse = CType(r.GetResponse, System.Net.HttpWebResponse)
-            Dim s As System.IO.Stream = res.GetResponseStream()
-            Dim sr As System.IO.StreamReader = New IO.StreamReader(s, System.Text.Encoding.GetEncoding(charCode))
-            source = sr.ReadToEnd()
-            sr.Close()
-            s.Close()
-            res.Close()
+            Using res As System.Net.HttpWebResponse = CType(r.GetResponse, System.Net.HttpWebResponse)
+                Dim s As System.IO.Stream = res.GetResponseStream()
+                Dim sr As System.IO.StreamReader = New IO.StreamReader(s, System.Text.Encoding.GetEncoding(charCode))
+                source = sr.ReadToEnd()
+                sr.Close()
+                s.Close()
+            End Using
             Return True
         Catch ex As Exception
             Return False
