@@ -85,7 +85,7 @@ Public Class Form1
         writeKeyword = HttpUtility.UrlEncode(keyword)
         Dim list As New ArrayList
         For j As Integer = 1 To 5
-            Dim url As String = " http://search.rakuten.co.jp/search/mall/" & writeKeyword & "/-/f." & 1 & "-p." & j & "-s.5-sf.0-st.A-v.2"
+            Dim url As String = " http://search.rakuten.co.jp/search/mall/" & writeKeyword & "/-/f.1-p." & j & "-s.5-sf.0-st.A-v.2"
             '楽天市場での検索
             If getwebpagesource(url, source, "utf-8") = False Then
             Else
