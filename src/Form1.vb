@@ -78,8 +78,8 @@ Public Class Form1
         End If
     End Sub
     Private Sub rakuten(ByVal keyword As String, ByVal afrid As String)
-        Dim buy As String
-        Dim bb As String
+        Dim itemId As String
+        Dim shopId As String
         Dim source As String = ""
         Dim writeKeyword As String = ""
         writeKeyword = HttpUtility.UrlEncode(keyword)
@@ -112,22 +112,22 @@ Public Class Form1
             MsgBox("楽天商品が見つかりません。キーワードを変更してください")
             Exit Sub
         End If
-        Dim o As Integer = 1
+        Dim productNumber As Integer = 1
         Dim writeText As String = ""
         For Each str As String In list
             If str <> "" Then
-                bb = Split(str, vbTab)(0)
-                buy = Split(str, vbTab)(1)
-                Dim reviewstr As String = review(bb, buy)
+                shopId = Split(str, vbTab)(0)
+                itemId = Split(str, vbTab)(1)
+                Dim reviewstr As String = review(shopId, itemId)
                 reviewstr = reviewstr.Replace("〓", "")
                 writeText = writeText & reviewstr
 
             End If
-            BackgroundWorker1.ReportProgress(2, CStr(o) & " 商品目のレビューを収集中")
-            o = o + 1
-            Dim iii As New StreamWriter(cpath & "\" & String.Join("_", keyword.Split(Path.GetInvalidFileNameChars())) & ".txt", True, System.Text.Encoding.Default)
-            iii.Write(writeText)
-            iii.Close()
+            BackgroundWorker1.ReportProgress(2, CStr(productNumber) & " 商品目のレビューを収集中")
+            productNumber = productNumber + 1
+            Dim writer As New StreamWriter(cpath & "\" & String.Join("_", keyword.Split(Path.GetInvalidFileNameChars())) & ".txt", True, System.Text.Encoding.Default)
+            writer.Write(writeText)
+            writer.Close()
             writeText = ""
             System.Threading.Thread.Sleep(1000)
 
@@ -135,26 +135,26 @@ Public Class Form1
         MsgBox("レビューを出力しました")
         BackgroundWorker1.ReportProgress(2, "入力待ちです")
     End Sub
-    Private Function review(ByVal num1 As String, ByVal num2 As String)
+    Private Function review(ByVal shopId As String, ByVal itemId As String)
         Dim source2 As String = ""
         Dim reviewresult As String = ""
         For j As Integer = 1 To 5
-            Dim ahh As String = "http://review.rakuten.co.jp/item/1/" & num1 & "_" & num2 & "/" & j & ".1/"
-            If getwebpagesource(ahh, source2, "euc-jp") = True Then
+            Dim url As String = "http://review.rakuten.co.jp/item/1/" & shopId & "_" & itemId & "/" & j & ".1/"
+            If getwebpagesource(url, source2, "euc-jp") = True Then
                 Dim reg2 As New System.Text.RegularExpressions.Regex( _
              "<dd class=""text"">(.*?)</dd>", _
              System.Text.RegularExpressions.RegexOptions.Singleline)
                 Dim m2 As System.Text.RegularExpressions.Match = reg2.Match(source2)
                 Do While m2.Success
-                    Dim h As String = m2.Groups(1).Value
-                    h = StrConv(h, VbStrConv.Narrow)
+                    Dim reviewText As String = m2.Groups(1).Value
+                    reviewText = StrConv(reviewText, VbStrConv.Narrow)
                     Dim regd As New System.Text.RegularExpressions.Regex( _
              "[0-9][0-9][0-9][0-9][0-9]", _
              System.Text.RegularExpressions.RegexOptions.Singleline)
-                    Dim reg_dat As System.Text.RegularExpressions.Match = regd.Match(h)
+                    Dim reg_dat As System.Text.RegularExpressions.Match = regd.Match(reviewText)
                     If reg_dat.Success = False Then
-                        If Not h.Contains("受注") Then
-                            If Not h.Contains("番号") Then
+                        If Not reviewText.Contains("受注") Then
+                            If Not reviewText.Contains("番号") Then
                                 reviewresult = reviewresult & m2.Groups(1).Value & vbCrLf
                             End If
                         End If
