@@ -63,7 +63,6 @@ Public Class Form1
         Dim b(10000) As Byte
         Dim g As New RNGCryptoServiceProvider
         g.GetBytes(b)
-        Dim i As Integer = 0
         For Each q As Integer In b
             ranarray.Add(q)
         Next
@@ -81,8 +80,7 @@ Public Class Form1
         Dim itemId As String
         Dim shopId As String
         Dim source As String = ""
-        Dim writeKeyword As String = ""
-        writeKeyword = HttpUtility.UrlEncode(keyword)
+        Dim writeKeyword As String = HttpUtility.UrlEncode(keyword)
         Dim list As New ArrayList
         For j As Integer = 1 To 5
             Dim url As String = " http://search.rakuten.co.jp/search/mall/" & writeKeyword & "/-/f.1-p." & j & "-s.5-sf.0-st.A-v.2"
@@ -123,7 +121,7 @@ Public Class Form1
                 writeText = writeText & reviewstr
 
             End If
-            BackgroundWorker1.ReportProgress(2, CStr(productNumber) & " 商品目のレビューを収集中")
+            BackgroundWorker1.ReportProgress(2, productNumber & " 商品目のレビューを収集中")
             productNumber = productNumber + 1
             Dim writer As New StreamWriter(cpath & "\" & String.Join("_", keyword.Split(Path.GetInvalidFileNameChars())) & ".txt", True, System.Text.Encoding.Default)
             writer.Write(writeText)
@@ -177,8 +175,6 @@ Public Class Form1
         Call rand()
         Call approve()
         Call approves()
-
-        Dim existsdata As String = ""
 
 
 
