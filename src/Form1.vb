@@ -27,7 +27,7 @@ Public Class Form1
         End If
     End Sub
 
-    Private Sub backgroundworker1_dowork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
+    Private Sub BackgroundWorker1_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
         Dim keyword As String = e.Argument
         If keyword = "" Then
             MsgBox("キーワードが指定されていません")
@@ -80,10 +80,10 @@ Public Class Form1
         Dim itemId As String
         Dim shopId As String
         Dim source As String = ""
-        Dim writeKeyword As String = HttpUtility.UrlEncode(keyword)
+        Dim encodedKeyword As String = HttpUtility.UrlEncode(keyword)
         Dim list As New ArrayList
         For j As Integer = 1 To 5
-            Dim url As String = " http://search.rakuten.co.jp/search/mall/" & writeKeyword & "/-/f.1-p." & j & "-s.5-sf.0-st.A-v.2"
+            Dim url As String = " http://search.rakuten.co.jp/search/mall/" & encodedKeyword & "/-/f.1-p." & j & "-s.5-sf.0-st.A-v.2"
             '楽天市場での検索
             If getwebpagesource(url, source, "utf-8") = False Then
             Else
